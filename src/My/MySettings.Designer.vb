@@ -43,4 +43,15 @@ Namespace My
             End Get
         End Property
     End Class
+
+    <Global.Microsoft.VisualBasic.HideModuleNameAttribute(), _
+     Global.System.Runtime.CompilerServices.CompilerGeneratedAttribute()> _
+    Friend Module MySettingsProperty
+
+        Friend ReadOnly Property Settings() As Global.TL_File_Sync.My.MySettings
+            Get
+                Return Global.TL_File_Sync.My.MySettings.Default
+            End Get
+        End Property
+    End Module
 End Namespace
