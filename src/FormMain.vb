@@ -32,6 +32,8 @@ Public Class FormMain
    Dim currentSyncFiles() As List(Of String)
    Dim currentSyncFileDates() As List(Of Long)
    Dim currentSyncDirectories() As List(Of String)
+   'Indexed by the action codes of SyncAction
+   Dim syncActionNames() As String = {"Copy file", "Create directory", "Delete file", "Delete directory"}
    Public Sub New()
       InitializeComponent()
       ' Worker1's DoWork is attached here instead of through a Handles clause. It runs the load,
@@ -239,6 +241,180 @@ Public Class FormMain
       ButtonSyncNow.Enabled = hasCheckedItems AndAlso Not synchronizing
       ButtonStop.Enabled = synchronizing
    End Sub
+   ''' <summary>
+   ''' Worker1 serves the load, prepare and perform steps chosen by the argument that continueSync
+   ''' passes, in the same way as worker2 and worker3.
+   ''' </summary>
+   Private Sub BackgroundWorker1_DoWork(sender As System.Object, e As System.ComponentModel.DoWorkEventArgs)
+      BackgroundWorker1.ReportProgress(0)
+      Select Case CStr(e.Argument)
+         Case "load previous sync data"
+            ' The layout is the one that worker2's "save current sync data" writes. Before the
+            ' first sync there is no such file and no previous data.
+            ReDim previousRootSyncItems(-1)
+            ReDim previousSyncFiles(-1)
+            ReDim previousSyncFileDates(-1)
+            ReDim previousSyncDirectories(-1)
+            Dim stillTrying As Boolean = IO.File.Exists("CALTADEX File Sync; previous sync data.ini")
+            Do While stillTrying
+               Try
+                  Using reader As New IO.StreamReader("CALTADEX File Sync; previous sync data.ini")
+                     Dim itemCount As Integer = CInt(reader.ReadLine)
+                     ReDim previousRootSyncItems(itemCount - 1)
+                     ReDim previousSyncFiles(itemCount - 1)
+                     ReDim previousSyncFileDates(itemCount - 1)
+                     ReDim previousSyncDirectories(itemCount - 1)
+                     Dim itemIndex As Integer = 0
+                     Do While (itemIndex < itemCount) AndAlso Not BackgroundWorker1.CancellationPending
+                        ' The stored paths end in "\".
+                        previousRootSyncItems(itemIndex) = New RootSyncItem(reader.ReadLine, reader.ReadLine)
+                        Dim fileCount As Integer = CInt(reader.ReadLine)
+                        ReDim previousSyncFiles(itemIndex)(fileCount - 1)
+                        ReDim previousSyncFileDates(itemIndex)(fileCount - 1)
+                        Dim fileIndex As Integer = 0
+                        Do While (fileIndex < fileCount) AndAlso Not BackgroundWorker1.CancellationPending
+                           previousSyncFiles(itemIndex)(fileIndex) = reader.ReadLine
+                           previousSyncFileDates(itemIndex)(fileIndex) = CLng(reader.ReadLine)
+                           fileIndex += 1
+                        Loop
+                        Dim directoryCount As Integer = CInt(reader.ReadLine)
+                        ReDim previousSyncDirectories(itemIndex)(directoryCount - 1)
+                        Dim directoryIndex As Integer = 0
+                        Do While (directoryIndex < directoryCount) AndAlso Not BackgroundWorker1.CancellationPending
+                           previousSyncDirectories(itemIndex)(directoryIndex) = reader.ReadLine
+                           directoryIndex += 1
+                        Loop
+                        itemIndex += 1
+                        BackgroundWorker1.ReportProgress(CInt(itemIndex * 100 / itemCount))
+                     Loop
+                  End Using
+                  stillTrying = False
+               Catch ex As Exception
+                  stillTrying = MessageBox.Show("Reading previous sync data from" & vbCrLf & "CALTADEX File Sync; previous sync data.ini" & vbCrLf & "failed." & vbCrLf & "Windows threw this exception:" & vbCrLf & ex.Message & vbCrLf & "Retry?", Me.Text & " - Error", MessageBoxButtons.YesNo, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1) = Windows.Forms.DialogResult.Yes
+                  backgroundWorker1Failed = Not stillTrying
+                  If backgroundWorker1Failed Then Exit Sub
+               End Try
+            Loop
+            previousSyncDataLoaded = Not BackgroundWorker1.CancellationPending
+         Case "prepare action list"
+            Dim itemCount As Integer = CheckedListBoxRootSyncSources.Items.Count
+            Dim item As RootSyncItem
+            syncActions = New List(Of SyncAction)
+            ReDim currentSyncFiles(itemCount - 1)
+            ReDim currentSyncFileDates(itemCount - 1)
+            ReDim currentSyncDirectories(itemCount - 1)
+            Dim itemIndex As Integer = 0
+            Do While (itemIndex < itemCount) AndAlso Not BackgroundWorker1.CancellationPending
+               item = CheckedListBoxRootSyncSources.Items(itemIndex)
+               Dim sourcePath As String = item.sourcePath & "\"
+               Dim destinationPath As String = item.destinationPath & "\"
+               ' Items can be added and removed between syncs, so the previous data is found by the
+               ' item's paths, not by its index.
+               Dim previousIndex As Integer = Array.FindIndex(previousRootSyncItems, Function(previous) previous.sourcePath = sourcePath AndAlso previous.destinationPath = destinationPath)
+               Dim files() As String = {}
+               Dim fileDates() As Long = {}
+               Dim directories() As String = {}
+               If CheckedListBoxRootSyncSources.GetItemChecked(itemIndex) Then
+                  files = currentSourceSyncFiles(itemIndex)
+                  fileDates = currentSourceSyncFileDates(itemIndex)
+                  directories = currentSourceSyncDirectories(itemIndex)
+                  ' The lists are sorted, so a directory is created before the ones inside it.
+                  Dim index As Integer = 0
+                  Do While (index < directories.Length) AndAlso Not BackgroundWorker1.CancellationPending
+                     If Array.BinarySearch(currentDestinationSyncDirectories(itemIndex), directories(index)) < 0 Then
+                        syncActions.Add(New SyncAction(sourcePath & directories(index), destinationPath & directories(index), SyncAction.actionCreateDirectory))
+                     End If
+                     index += 1
+                  Loop
+                  index = 0
+                  Do While (index < files.Length) AndAlso Not BackgroundWorker1.CancellationPending
+                     Dim destinationIndex As Integer = Array.BinarySearch(currentDestinationSyncFiles(itemIndex), files(index))
+                     If destinationIndex < 0 OrElse currentDestinationSyncFileDates(itemIndex)(destinationIndex) <> fileDates(index) Then
+                        syncActions.Add(New SyncAction(sourcePath & files(index), destinationPath & files(index), SyncAction.actionCopyFile))
+                     End If
+                     index += 1
+                  Loop
+                  addDeleteActions(destinationPath, currentDestinationSyncFiles(itemIndex), files, If(previousIndex < 0, New String() {}, previousSyncFiles(previousIndex)), SyncAction.actionDeleteFile)
+                  addDeleteActions(destinationPath, currentDestinationSyncDirectories(itemIndex), directories, If(previousIndex < 0, New String() {}, previousSyncDirectories(previousIndex)), SyncAction.actionDeleteDirectory)
+               ElseIf previousIndex >= 0 Then
+                  ' An unchecked item keeps the data of its last sync.
+                  files = previousSyncFiles(previousIndex)
+                  fileDates = previousSyncFileDates(previousIndex)
+                  directories = previousSyncDirectories(previousIndex)
+               End If
+               currentSyncFiles(itemIndex) = New List(Of String)(files)
+               currentSyncFileDates(itemIndex) = New List(Of Long)(fileDates)
+               currentSyncDirectories(itemIndex) = New List(Of String)(directories)
+               itemIndex += 1
+               BackgroundWorker1.ReportProgress(CInt(itemIndex * 100 / itemCount))
+            Loop
+            ' The dialog runs on the form's thread, over the main window. Its Cancel aborts the
+            ' sync.
+            If Not BackgroundWorker1.CancellationPending Then
+               backgroundWorker1Failed = Not CBool(Me.Invoke(New Func(Of Boolean)(AddressOf confirmSyncActions)))
+               If backgroundWorker1Failed Then Exit Sub
+            End If
+            actionListPrepared = Not BackgroundWorker1.CancellationPending
+         Case "perform actions"
+            ' For each item the list holds the directories to create, then the files to copy,
+            ' then the files and the directories to delete, the inner ones first.
+            Dim actionCount As Integer = syncActions.Count
+            Dim actionIndex As Integer = 0
+            Do While (actionIndex < actionCount) AndAlso Not BackgroundWorker1.CancellationPending
+               Dim action As SyncAction = syncActions(actionIndex)
+               Dim stillTrying As Boolean = True
+               Do While stillTrying
+                  Try
+                     Select Case action.action
+                        Case SyncAction.actionCopyFile
+                           IO.File.Copy(action.sourcePath, action.destinationPath, True)
+                        Case SyncAction.actionCreateDirectory
+                           IO.Directory.CreateDirectory(action.destinationPath)
+                        Case SyncAction.actionDeleteFile
+                           IO.File.Delete(action.sourcePath)
+                        Case SyncAction.actionDeleteDirectory
+                           IO.Directory.Delete(action.sourcePath)
+                     End Select
+                     stillTrying = False
+                  Catch ex As Exception
+                     stillTrying = MessageBox.Show(syncActionNames(action.action) & vbCrLf & action.sourcePath & vbCrLf & "failed." & vbCrLf & "Windows threw this exception:" & vbCrLf & ex.Message & vbCrLf & "Retry?", Me.Text & " - Error", MessageBoxButtons.YesNo, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1) = Windows.Forms.DialogResult.Yes
+                     backgroundWorker1Failed = Not stillTrying
+                     If backgroundWorker1Failed Then Exit Sub
+                  End Try
+               Loop
+               actionIndex += 1
+               BackgroundWorker1.ReportProgress(CInt(actionIndex * 100 / actionCount))
+            Loop
+            syncActionsPerformed = Not BackgroundWorker1.CancellationPending
+      End Select
+      e.Cancel = BackgroundWorker1.CancellationPending
+   End Sub
+   ''' <summary>
+   ''' Adds a delete action for each entry that the destination holds, the source no longer has and
+   ''' the previous sync recorded; what no sync put there stays. The sorted entries are walked from
+   ''' the end, so a directory comes after the ones inside it.
+   ''' </summary>
+   Private Sub addDeleteActions(destinationPath As String, destinationEntries() As String, sourceEntries() As String, previousEntries() As String, action As Byte)
+      Dim index As Integer = destinationEntries.Length - 1
+      Do While (index >= 0) AndAlso Not BackgroundWorker1.CancellationPending
+         If Array.BinarySearch(sourceEntries, destinationEntries(index)) < 0 AndAlso Array.BinarySearch(previousEntries, destinationEntries(index)) >= 0 Then
+            syncActions.Add(New SyncAction(destinationPath & destinationEntries(index), action))
+         End If
+         index -= 1
+      Loop
+   End Sub
+   ''' <summary>
+   ''' Shows syncActions in FormConfirmationDialog, one row each, and returns whether they were
+   ''' confirmed.
+   ''' </summary>
+   Private Function confirmSyncActions() As Boolean
+      Using dialog As New FormConfirmationDialog
+         For Each action As SyncAction In syncActions
+            dialog.DataGridViewSyncActions.Rows.Add(syncActionNames(action.action), action.sourcePath, action.destinationPath)
+         Next
+         Return dialog.ShowDialog(Me) = Windows.Forms.DialogResult.OK
+      End Using
+   End Function
    Private Sub BackgroundWorker1_ProgressChanged(sender As Object, e As System.ComponentModel.ProgressChangedEventArgs) Handles BackgroundWorker1.ProgressChanged
       ToolStripProgressBar1.Value = e.ProgressPercentage
    End Sub
