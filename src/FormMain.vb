@@ -117,16 +117,21 @@ Public Class FormMain
    Private Sub ButtonOK_Click(sender As System.Object, e As System.EventArgs) Handles ButtonOK.Click
       Dim index As Integer = CheckedListBoxRootSyncSources.SelectedIndex
       Dim item As RootSyncItem = CheckedListBoxRootSyncSources.Items(index)
-      ' Writing the item back into its slot makes the list show the changed destination.
+      ' Writing the item back into its slot makes the list show the changed destination. Mono's
+      ' list drops the slot's check state then, so it is set again.
+      Dim checked As Boolean = CheckedListBoxRootSyncSources.GetItemChecked(index)
       item.destinationPath = TextBoxDestination.Text
       CheckedListBoxRootSyncSources.Items(index) = item
+      CheckedListBoxRootSyncSources.SetItemChecked(index, checked)
    End Sub
    Private Sub ButtonBrowse_Click(sender As System.Object, e As System.EventArgs) Handles ButtonBrowse.Click
       If FolderBrowserDialogDestination.ShowDialog = System.Windows.Forms.DialogResult.OK Then
          Dim index As Integer = CheckedListBoxRootSyncSources.SelectedIndex
          Dim item As RootSyncItem = CheckedListBoxRootSyncSources.Items(index)
+         Dim checked As Boolean = CheckedListBoxRootSyncSources.GetItemChecked(index)
          item.destinationPath = FolderBrowserDialogDestination.SelectedPath
          CheckedListBoxRootSyncSources.Items(index) = item
+         CheckedListBoxRootSyncSources.SetItemChecked(index, checked)
       End If
    End Sub
    Private Sub ButtonSyncNow_Click(sender As System.Object, e As System.EventArgs) Handles ButtonSyncNow.Click
@@ -188,7 +193,9 @@ Public Class FormMain
             BackgroundWorker1.RunWorkerAsync("load previous sync data")
             BackgroundWorker2.RunWorkerAsync("get source sync files")
             BackgroundWorker3.RunWorkerAsync("get destination sync files")
-         ElseIf previousSyncDataLoaded AndAlso sourceSyncFilesGot AndAlso destinationSyncFilesGot Then
+         ElseIf previousSyncDataLoaded AndAlso sourceSyncFilesGot AndAlso destinationSyncFilesGot AndAlso Not (BackgroundWorker1.IsBusy OrElse BackgroundWorker2.IsBusy OrElse BackgroundWorker3.IsBusy) Then
+            ' The flags are set inside DoWork, before a worker's completion arrives, so this stage
+            ' also waits until no worker is busy; worker1 is started again here.
             previousSyncDataLoaded = False
             sourceSyncFilesGot = False
             destinationSyncFilesGot = False
@@ -412,6 +419,8 @@ Public Class FormMain
          For Each action As SyncAction In syncActions
             dialog.DataGridViewSyncActions.Rows.Add(syncActionNames(action.action), action.sourcePath, action.destinationPath)
          Next
+         ' With the focus in the grid, Enter would move to the next row instead of pressing OK.
+         dialog.ActiveControl = dialog.ButtonOK
          Return dialog.ShowDialog(Me) = Windows.Forms.DialogResult.OK
       End Using
    End Function
