@@ -94,6 +94,17 @@ Public Class FormMainTests
       IO.File.SetLastWriteTimeUtc(path, lastWriteTimeUtc)
    End Sub
 
+   ''' <summary>Syncs an empty source, then adds a file to it; returns the previous sync data.</summary>
+   Private Function syncEmptyFoldersThenAddAFile() As String
+      IO.Directory.CreateDirectory(source)
+      IO.Directory.CreateDirectory(destination)
+      open("1", source, destination, "True")
+      syncNow()
+      Dim previousSyncData As String = IO.File.ReadAllText("CALTADEX File Sync; previous sync data.ini")
+      writeFile(IO.Path.Combine(source, "new.txt"), "new", New Date(2020, 1, 1))
+      Return previousSyncData
+   End Function
+
    Private Function item(index As Integer) As RootSyncItem
       Return form.CheckedListBoxRootSyncSources.Items(index)
    End Function
@@ -209,12 +220,7 @@ Public Class FormMainTests
 
    <Fact>
    Public Sub CancelInTheConfirmationDialogAbortsTheSync()
-      IO.Directory.CreateDirectory(source)
-      IO.Directory.CreateDirectory(destination)
-      open("1", source, destination, "True")
-      syncNow()
-      Dim previousSyncData As String = IO.File.ReadAllText("CALTADEX File Sync; previous sync data.ini")
-      writeFile(IO.Path.Combine(source, "new.txt"), "new", New Date(2020, 1, 1))
+      Dim previousSyncData As String = syncEmptyFoldersThenAddAFile()
       answer = Function(dialog) If(TypeOf dialog Is FormConfirmationDialog, DialogResult.Cancel, DialogResult.OK)
       syncNow()
       Assert.Equal(1, actionRows.Count)
@@ -227,12 +233,7 @@ Public Class FormMainTests
 
    <Fact>
    Public Sub StopCancelsTheSyncWithOneAbortMessage()
-      IO.Directory.CreateDirectory(source)
-      IO.Directory.CreateDirectory(destination)
-      open("1", source, destination, "True")
-      syncNow()
-      Dim previousSyncData As String = IO.File.ReadAllText("CALTADEX File Sync; previous sync data.ini")
-      writeFile(IO.Path.Combine(source, "new.txt"), "new", New Date(2020, 1, 1))
+      Dim previousSyncData As String = syncEmptyFoldersThenAddAFile()
       captions.Clear()
       ' Stop is pressed while "Looking for changes." shows: it is queued on the form's thread ahead
       ' of anything that worker1 can send back from its prepare step.
