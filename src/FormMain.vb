@@ -157,9 +157,13 @@ Public Class FormMain
    ''' running, a completion matches no branch and does nothing.
    ''' </summary>
    Private Sub continueSync(abort As Boolean)
-      If abort OrElse backgroundWorker1Failed OrElse backgroundWorker2Failed OrElse backgroundWorker3Failed Then
-         ' When several workers are cancelled at once, each completion calls in with abort set.
-         ' This flag keeps the message to one per run, and Sync now clears it again.
+      If abort OrElse abortMessageAlreadyShown OrElse backgroundWorker1Failed OrElse backgroundWorker2Failed OrElse backgroundWorker3Failed Then
+         ' One failed or cancelled worker aborts the sync, so the others are cancelled too. After
+         ' that every completion of the run lands here, and this flag keeps the message to one per
+         ' run; Sync now clears it again.
+         BackgroundWorker1.CancelAsync()
+         BackgroundWorker2.CancelAsync()
+         BackgroundWorker3.CancelAsync()
          If Not abortMessageAlreadyShown Then
             abortMessageAlreadyShown = True
             MessageBox.Show("Synchronization aborted.", Me.Text + " - Information", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
@@ -172,8 +176,8 @@ Public Class FormMain
          actionListPrepared = False
          syncActionsPerformed = False
          currentSyncDataSaved = False
-         'Reset sync status flags.
-         synchronizing = False
+         'Reset sync status flags. The sync ends when the last busy worker has completed.
+         synchronizing = BackgroundWorker1.IsBusy OrElse BackgroundWorker2.IsBusy OrElse BackgroundWorker3.IsBusy
          backgroundWorker1Failed = False
          backgroundWorker2Failed = False
          backgroundWorker3Failed = False
@@ -181,7 +185,7 @@ Public Class FormMain
          ToolStripProgressBar2.Value = 0
          ToolStripProgressBar3.Value = 0
          configureControls()
-         ToolStripStatusLabel1.Text = "Synchronization aborted. Ready."
+         ToolStripStatusLabel1.Text = If(synchronizing, "Stopping. Please wait.", "Synchronization aborted. Ready.")
       Else
          If nothingDone Then
             nothingDone = False
@@ -428,7 +432,7 @@ Public Class FormMain
       ToolStripProgressBar1.Value = e.ProgressPercentage
    End Sub
    Private Sub BackgroundWorker1_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorker1.RunWorkerCompleted
-      continueSync(e.Cancelled)
+      continueSync(e.Cancelled OrElse e.Error IsNot Nothing)
    End Sub
    Private Sub BackgroundWorker2_DoWork(sender As System.Object, e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorker2.DoWork
       BackgroundWorker2.ReportProgress(0)
@@ -579,7 +583,7 @@ Public Class FormMain
       ToolStripProgressBar2.Value = e.ProgressPercentage
    End Sub
    Private Sub BackgroundWorker2_RunWorkerCompleted(sender As System.Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorker2.RunWorkerCompleted
-      continueSync(e.Cancelled)
+      continueSync(e.Cancelled OrElse e.Error IsNot Nothing)
    End Sub
    ''' <summary>
    ''' This mirrors the source collection in worker2 for the destination side and sets its own
@@ -669,6 +673,6 @@ Public Class FormMain
       ToolStripProgressBar3.Value = e.ProgressPercentage
    End Sub
    Private Sub BackgroundWorker3_RunWorkerCompleted(sender As System.Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorker3.RunWorkerCompleted
-      continueSync(e.Cancelled)
+      continueSync(e.Cancelled OrElse e.Error IsNot Nothing)
    End Sub
 End Class

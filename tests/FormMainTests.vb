@@ -261,6 +261,35 @@ Public Class FormMainTests
    End Sub
 
    <Fact>
+   Public Sub SyncNowStaysOffUntilEveryWorkerOfAnAbortedSyncIsDone()
+      ' The previous sync data is a pipe, so worker1 loads it only when the test writes to it; the
+      ' missing source makes worker2 fail meanwhile.
+      IO.Directory.CreateDirectory(destination)
+      Process.Start("mkfifo", """CALTADEX File Sync; previous sync data.ini""").WaitForExit()
+      open("1", source, destination, "True")
+      answer = Function(dialog) If(dialog.Text.EndsWith(" - Error"), DialogResult.No, DialogResult.OK)
+      form.ButtonSyncNow.PerformClick()
+      waitUntil(Function() captions.Contains("CALTADEX File Sync 1.0.4 - Information"))
+      Assert.True(form.BackgroundWorker1.IsBusy)
+      Assert.False(form.ButtonSyncNow.Enabled)
+      ' Another process writes it, as Mono's sharing check would refuse this one.
+      Process.Start("sh", "-c ""echo 0 > 'CALTADEX File Sync; previous sync data.ini'""").WaitForExit()
+      waitUntil(Function() form.ButtonSyncNow.Enabled)
+      Assert.Equal("Synchronization aborted. Ready.", form.ToolStripStatusLabel1.Text)
+      Assert.Equal(1, captions.FindAll(Function(caption) caption.EndsWith(" - Information")).Count)
+   End Sub
+
+   <Fact>
+   Public Sub AStepThatThrowsAbortsTheSync()
+      Dim previousSyncData As String = syncEmptyFoldersThenAddAFile()
+      ' Saving the current sync data throws where a directory has the file's name.
+      IO.Directory.CreateDirectory("CALTADEX File Sync; current sync data.ini")
+      syncNow()
+      Assert.Equal("Synchronization aborted. Ready.", form.ToolStripStatusLabel1.Text)
+      Assert.Equal(previousSyncData, IO.File.ReadAllText("CALTADEX File Sync; previous sync data.ini"))
+   End Sub
+
+   <Fact>
    Public Sub AnUncheckedItemKeepsItsSyncDataWhileAnItemIsAddedBeforeIt()
       ' The previous data is found by paths: after "z" moves to index 1 and sits out a sync
       ' unchecked, a file deleted from its source is still known to have been synced.
