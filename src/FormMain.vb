@@ -50,8 +50,8 @@ Public Class FormMain
          For i As Integer = 0 To count - 1
             Dim sourcePath As String = reader.ReadLine
             Dim destinationPath As String = reader.ReadLine
-            Dim selected As Boolean = CBool(reader.ReadLine)
-            CheckedListBoxRootSyncSources.Items.Add(New RootSyncItem(sourcePath, destinationPath), selected)
+            Dim checked As Boolean = CBool(reader.ReadLine)
+            CheckedListBoxRootSyncSources.Items.Add(New RootSyncItem(sourcePath, destinationPath), checked)
          Next
          reader.Close()
       End If
