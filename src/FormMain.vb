@@ -546,7 +546,7 @@ Public Class FormMain
             writer.WriteLine(itemCount)
             Dim item As RootSyncItem
             Dim itemIndex As Integer = 0
-            Dim fileCount, directoryCount, fileIndex As Integer
+            Dim fileCount, directoryCount, fileIndex, directoryIndex As Integer
             Do While (itemIndex < itemCount) AndAlso Not BackgroundWorker2.CancellationPending
                item = CheckedListBoxRootSyncSources.Items(itemIndex)
                writer.WriteLine(item.sourcePath & "\")
@@ -562,10 +562,10 @@ Public Class FormMain
                Loop
                directoryCount = currentSyncDirectories(itemIndex).Count
                writer.WriteLine(directoryCount)
-               fileIndex = 0
-               Do While (fileIndex < directoryCount) AndAlso Not BackgroundWorker2.CancellationPending
-                  writer.WriteLine(currentSyncDirectories(itemIndex)(fileIndex))
-                  fileIndex += 1
+               directoryIndex = 0
+               Do While (directoryIndex < directoryCount) AndAlso Not BackgroundWorker2.CancellationPending
+                  writer.WriteLine(currentSyncDirectories(itemIndex)(directoryIndex))
+                  directoryIndex += 1
                Loop
                itemIndex += 1
                BackgroundWorker2.ReportProgress(CInt(itemIndex * 100 / itemCount))
